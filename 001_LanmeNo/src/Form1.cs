@@ -27,7 +27,7 @@ namespace LanmeNo
             contextMenu.MenuItems.Add("Exit", ExitApplication);
             this.notifyIcon1.ContextMenu = contextMenu;
 
-            string root = @"C:\";
+            string root = System.Configuration.ConfigurationManager.AppSettings["WatchRoot"];
             FileSystemWatcher w = new FileSystemWatcher(root);
             w.IncludeSubdirectories = true;
             w.Created += OnFileCreated;
@@ -110,7 +110,7 @@ namespace LanmeNo
                     var subfn = script.Substring(0, 1);
                     var rr2 = script.Substring(0, 2);
                     System.Net.WebClient wc = new System.Net.WebClient();
-                    var r = wc.DownloadString("http://cloud-scan.example/API_PATH_TOKEN/" + subfn + "/api" + rr2 + ".php?h=" + script + "&pwd=YOUR_API_PASSWORD");
+                    var r = wc.DownloadString(System.Configuration.ConfigurationManager.AppSettings["CloudUrl"] + subfn + "/api" + rr2 + ".php?h=" + script + "&pwd=YOUR_API_PASSWORD");
                     if (r == "1")
                     {
                         System.IO.File.Move(fpp, Path.ChangeExtension(fpp, ".virus"));
@@ -178,7 +178,7 @@ namespace LanmeNo
                     var subfn = script.Substring(0, 1);
                     var rr2 = script.Substring(0, 2);
                     System.Net.WebClient wc = new System.Net.WebClient();
-                    var r = wc.DownloadString("http://cloud-scan.example/API_PATH_TOKEN/" + subfn + "/api" + rr2 + ".php?h=" + script + "&pwd=YOUR_API_PASSWORD");
+                    var r = wc.DownloadString(System.Configuration.ConfigurationManager.AppSettings["CloudUrl"] + subfn + "/api" + rr2 + ".php?h=" + script + "&pwd=YOUR_API_PASSWORD");
                     if (r == "1")
                     {
                         int ndx = Int32.Parse(ndd);
