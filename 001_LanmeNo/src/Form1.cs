@@ -104,7 +104,7 @@ namespace LanmeNo
         {
             try
             {
-                if (!(fpp.Contains("system32") == true) && (fpp.Contains(".exe") == true))
+                if (!(fpp.ToLower().Contains("system32") == true) && (fpp.ToLower().Contains(".exe") == true))
                 {
                     string script = GetMD5HashFromFile(fpp);
                     var subfn = script.Substring(0, 1);
@@ -120,6 +120,12 @@ namespace LanmeNo
                         notifyIcon1.ShowBalloonTip(1000);
                     }
                 }
+            }
+            catch (IOException ex) when ((ex.HResult & 0xFFFF) == 32)
+            {
+                // Locked by its writer: scan it on the next tick.
+                lock (filesToProcess) filesToProcess.Add(fpp);
+                aTimer.Start();
             }
             catch { }
         }
@@ -172,7 +178,7 @@ namespace LanmeNo
                 string path = (instance.Properties["ExecutablePath"].Value.ToString());
                 string ndd = (instance.Properties["ProcessID"].Value.ToString());
                 string fpp = path;
-                if (!(fpp.Contains("system32") == true))
+                if (!(fpp.ToLower().Contains("system32") == true))
                 {
                     string script = GetMD5HashFromFile(fpp);
                     var subfn = script.Substring(0, 1);

@@ -37,7 +37,7 @@ public class Form1Tests
 
     static bool Until(Func<bool> done)
     {
-        for (int i = 0; i < 100 && !done(); i++) Thread.Sleep(100);
+        for (int i = 0; i < 100 && !done(); i++) { Application.DoEvents(); Thread.Sleep(100); }
         return done();
     }
 
@@ -46,9 +46,9 @@ public class Form1Tests
     [Fact]
     public void NewListedExeBecomesVirusAndOthersStay()
     {
-        string listed = Write(Path.Combine(Home, "watched", "bad.exe"), new byte[0], true);
-        string sameHashText = Path.Combine(Home, "watched", "bad.txt");
-        File.Copy(listed, sameHashText);
+        string sameHashText = Write(Path.Combine(Home, "watched", "bad.txt"), new byte[0], true);
+        string listed = Path.Combine(Home, "watched", "bad.exe");
+        File.Copy(sameHashText, listed);
         string unlisted = Write(Path.Combine(Home, "watched", "sub", "good.exe"), new byte[0], false);
 
         Assert.True(Until(() => File.Exists(Path.ChangeExtension(listed, ".virus"))));
@@ -56,6 +56,14 @@ public class Form1Tests
         Assert.False(File.Exists(listed));
         Assert.True(File.Exists(sameHashText) && File.Exists(unlisted));
         Assert.Equal("Threat Detected >> " + listed, Icon(form).BalloonTipText);
+
+        string held = Path.Combine(Home, "watched", "HELD.EXE");
+        using (var writer = File.Create(held))
+        {
+            writer.Write(File.ReadAllBytes(Write(Path.Combine(Home, "held"), new byte[0], true)), 0, 16);
+            Thread.Sleep(500);
+        }
+        Assert.True(Until(() => File.Exists(Path.ChangeExtension(held, ".virus"))));
     }
 
     [Fact]

@@ -85,7 +85,7 @@ Public Class frmmain
     End Sub
 
     Private Sub QuitToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles QuitToolStripMenuItem.Click
-        If MsgBox("Sind Sie sicher, dass Sie aufhören möchten?", MsgBoxStyle.Critical Or MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "Aufhören Alvivik") = MsgBoxResult.Yes Then
+        If MsgBox("Sind Sie sicher, dass Sie aufhören möchten?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "Aufhören Alvivik") = MsgBoxResult.Yes Then
             Me.Close()
         End If
     End Sub
@@ -171,6 +171,7 @@ Public Class frmmain
     End Sub
 
     Public Sub HandleCrash(ByVal s1 As ErrObject, ByVal ex1 As Exception)
+        jLog("Error Occured: " & ex1.ToString(), True)
         ' Closing raises FormClosed, which writes the shutdown lines to the log.
         Me.Close()
     End Sub
@@ -194,14 +195,14 @@ Public Class frmmain
     End Property
 
     ''' <summary>
-    ''' Timer1 ticks every 1000 ms, so cTick counts seconds; with SchedMinutes = 5 the equality
+    ''' Timer1 ticks every 1000 ms, so cTick counts seconds; with SchedMinutes = 5 the check
     ''' holds at cTick = 300. A value of 0 turns scheduled memory management off.
     ''' </summary>
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
         cTick += 1
         cMin = cTick / 60
 
-        If cMin = My.Settings.SchedMinutes And My.Settings.SchedMinutes > 0 Then
+        If cMin >= My.Settings.SchedMinutes And My.Settings.SchedMinutes > 0 Then
             Console.WriteLine("Scheduled Memory Management Started")
             ManageMemory()
             ' Restarting the count makes the schedule repeat, e.g. every 300 ticks for 5 minutes.

@@ -18,7 +18,7 @@ Module modmain
     Private bFirstRun As Boolean?
 
     Public Sub jLog(ByVal sText As String, ByVal bCrash As Boolean)
-        File.AppendAllText(Path.Combine(My.Settings.LogPath, "AlvivikUSB.log"), Now.ToString("yyyy-MM-dd HH:mm:ss") & " " & sText & vbCrLf)
+        File.AppendAllText(Path.Combine(If(bCrash, My.Settings.CrashPath, My.Settings.LogPath), "AlvivikUSB.log"), Now.ToString("yyyy-MM-dd HH:mm:ss") & " " & sText & vbCrLf)
     End Sub
 
     Public Function WinDrive() As String

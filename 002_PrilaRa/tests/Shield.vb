@@ -34,7 +34,7 @@ Module Shield
     ' A scanner that writes the arguments it gets into the file whose name it returns.
     Public Function UseScanner() As String
         Dim script As String = Path.Combine(Folder("scanner"), "scan.sh")
-        File.WriteAllText(script, "#!/bin/sh" & vbLf & "printf '%s\n' ""$*"" > " & script & ".args" & vbLf)
+        File.WriteAllText(script, "#!/bin/sh" & vbLf & "printf '%s\n' ""$*"" >$0.t;mv $0.t $0.args" & vbLf)
         Process.Start("chmod", "+x " & script).WaitForExit()
         File.Delete(script & ".args")
         Settings.UseVirusScanner = True

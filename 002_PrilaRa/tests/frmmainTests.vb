@@ -60,6 +60,14 @@ Public Class frmmainTests
     End Sub
 
     <Fact>
+    Public Sub CrashIsLoggedInTheCrashPath()
+        Dim form As frmmain = Main()
+        Settings.CrashPath = Folder("crash")
+        form.HandleCrash(Nothing, New DivideByZeroException())
+        Assert.Contains("DivideByZeroException", File.ReadAllText(Path.Combine(Folder("crash"), "AlvivikUSB.log")))
+    End Sub
+
+    <Fact>
     Public Sub ProtectionSwitchesOffAndOn()
         Dim form As frmmain = Main()
         form.RealTimeProtectionToolStripMenuItem.PerformClick()
@@ -129,6 +137,8 @@ Public Class frmmainTests
         Assert.Equal(2, Runs(120))
         Settings.SchedMinutes = 0
         Assert.Equal(0, Runs(180))
+        Settings.SchedMinutes = 1
+        Assert.Equal(1, Runs(1))
     End Sub
 
 End Class
