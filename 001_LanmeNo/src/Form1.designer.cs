@@ -1,7 +1,3 @@
-/* 
- * src/LanmeNo/Form1.designer.cs
- */
-
 namespace LanmeNo
 {
     partial class Form1
