@@ -76,7 +76,7 @@ namespace LanmeNo
             }
             foreach (string file in files)
             {
-                CV(file);
+                CheckFile(file);
             }
         }
         #endregion
@@ -100,23 +100,21 @@ namespace LanmeNo
         {
 
         }
-        public void CV(string fpp)
+        public void CheckFile(string path)
         {
             try
             {
-                if (!(fpp.ToLower().Contains("system32") == true) && (fpp.ToLower().Contains(".exe") == true))
+                if (!path.ToLower().Contains("system32") && path.ToLower().Contains(".exe"))
                 {
-                    string script = GetMD5HashFromFile(fpp);
-                    var subfn = script.Substring(0, 1);
-                    var rr2 = script.Substring(0, 2);
+                    string hash = GetMD5HashFromFile(path);
                     System.Net.WebClient wc = new System.Net.WebClient();
-                    var r = wc.DownloadString(System.Configuration.ConfigurationManager.AppSettings["CloudUrl"] + subfn + "/api" + rr2 + ".php?h=" + script + "&pwd=YOUR_API_PASSWORD");
-                    if (r == "1")
+                    var answer = wc.DownloadString(System.Configuration.ConfigurationManager.AppSettings["CloudUrl"] + hash.Substring(0, 1) + "/api" + hash.Substring(0, 2) + ".php?h=" + hash + "&pwd=YOUR_API_PASSWORD");
+                    if (answer == "1")
                     {
-                        System.IO.File.Move(fpp, Path.ChangeExtension(fpp, ".virus"));
+                        System.IO.File.Move(path, Path.ChangeExtension(path, ".virus"));
                         notifyIcon1.BalloonTipIcon = ToolTipIcon.Info;
                         notifyIcon1.BalloonTipTitle = "Alvivik Real Time Protection";
-                        notifyIcon1.BalloonTipText = "Threat Detected >> " + fpp;
+                        notifyIcon1.BalloonTipText = "Threat Detected >> " + path;
                         notifyIcon1.ShowBalloonTip(1000);
                     }
                 }
@@ -124,7 +122,7 @@ namespace LanmeNo
             catch (IOException ex) when ((ex.HResult & 0xFFFF) == 32)
             {
                 // Locked by its writer: scan it on the next tick.
-                lock (filesToProcess) filesToProcess.Add(fpp);
+                lock (filesToProcess) filesToProcess.Add(path);
                 aTimer.Start();
             }
             catch { }
@@ -174,25 +172,20 @@ namespace LanmeNo
             try
             {
                 ManagementBaseObject instance = (ManagementBaseObject)e.NewEvent.Properties["TargetInstance"].Value;
-                string name = instance.Properties["Name"].Value.ToString();
-                string path = (instance.Properties["ExecutablePath"].Value.ToString());
-                string ndd = (instance.Properties["ProcessID"].Value.ToString());
-                string fpp = path;
-                if (!(fpp.ToLower().Contains("system32") == true))
+                string path = instance.Properties["ExecutablePath"].Value.ToString();
+                string processId = instance.Properties["ProcessID"].Value.ToString();
+                if (!path.ToLower().Contains("system32"))
                 {
-                    string script = GetMD5HashFromFile(fpp);
-                    var subfn = script.Substring(0, 1);
-                    var rr2 = script.Substring(0, 2);
+                    string hash = GetMD5HashFromFile(path);
                     System.Net.WebClient wc = new System.Net.WebClient();
-                    var r = wc.DownloadString(System.Configuration.ConfigurationManager.AppSettings["CloudUrl"] + subfn + "/api" + rr2 + ".php?h=" + script + "&pwd=YOUR_API_PASSWORD");
-                    if (r == "1")
+                    var answer = wc.DownloadString(System.Configuration.ConfigurationManager.AppSettings["CloudUrl"] + hash.Substring(0, 1) + "/api" + hash.Substring(0, 2) + ".php?h=" + hash + "&pwd=YOUR_API_PASSWORD");
+                    if (answer == "1")
                     {
-                        int ndx = Int32.Parse(ndd);
-                        KillProcessAndChildren(ndx);
+                        KillProcessAndChildren(Int32.Parse(processId));
                         System.IO.File.Move(path, Path.ChangeExtension(path, ".virus"));
                         notifyIcon1.BalloonTipIcon = ToolTipIcon.Info;
                         notifyIcon1.BalloonTipTitle = "Alvivik Real Time Protection";
-                        notifyIcon1.BalloonTipText = "Threat Detected >> " + fpp;
+                        notifyIcon1.BalloonTipText = "Threat Detected >> " + path;
                         notifyIcon1.ShowBalloonTip(3000);
                     }
                 }
