@@ -1,7 +1,7 @@
 Imports System.Runtime.InteropServices
 
 ''' <summary>
-''' x1: receives the WM_DEVICECHANGE messages of frmmain's window and tells of volumes that come and go.
+''' Hook: receives the WM_DEVICECHANGE messages of frmmain's window and tells of volumes that come and go.
 ''' </summary>
 Public Class DeviceHook
     Inherits NativeWindow

@@ -67,7 +67,7 @@ Public Class frmmain
             End If
 
             jLog("Attaching to Windows System...", False)
-            x1.AssignHandle(Me.Handle) 'hook into the windows procedure so we can receive WM_DEVICECHANGES notification
+            Hook.AssignHandle(Me.Handle) 'hook into the windows procedure so we can receive WM_DEVICECHANGES notification
             Tray.Icon = Me.Icon
             cProtect = True
             ' Matches mnudev, which starts unchecked.

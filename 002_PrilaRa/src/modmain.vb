@@ -4,7 +4,7 @@ Imports Microsoft.Win32
 
 Module modmain
 
-    Public x1 As New DeviceHook
+    Public Hook As New DeviceHook
     Public TrayClick As Boolean
     Public cProtect As Boolean
     Public DevNotify As Boolean
