@@ -11,7 +11,7 @@ Public Class frmmain
         jLog(" ", False)
     End Sub
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub frmmain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         Me.Visible = False
         Me.Hide()
         sOnScan = False
@@ -77,9 +77,9 @@ Public Class frmmain
             MsgBalloon("Wechseldatenträgerschutz aktiviert", "Alvivik USB Shield Aktiviert", ToolTipIcon.Info)
 
             jLog("******APP STARTED SUCCESSFULLY******", False)
-        Catch ex1 As Exception
+        Catch ex As Exception
             Me.Hide()
-            HandleCrash(Err, ex1)
+            HandleCrash(Err, ex)
         End Try
 
     End Sub
@@ -162,7 +162,7 @@ Public Class frmmain
         DevNotify = mnudev.Checked
     End Sub
 
-    Private Sub VaccinateDrivesToolStripMenuItem_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles VaccinateDrivesToolStripMenuItem.Click
+    Private Sub VaccinateDrivesToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles VaccinateDrivesToolStripMenuItem.Click
         frmimmune.Show()
     End Sub
 
@@ -170,8 +170,8 @@ Public Class frmmain
         frmunhide.Show()
     End Sub
 
-    Public Sub HandleCrash(ByVal s1 As ErrObject, ByVal ex1 As Exception)
-        jLog("Error Occured: " & ex1.ToString(), True)
+    Public Sub HandleCrash(ByVal errInfo As ErrObject, ByVal ex As Exception)
+        jLog("Error Occured: " & ex.ToString(), True)
         ' Closing raises FormClosed, which writes the shutdown lines to the log.
         Me.Close()
     End Sub
