@@ -5,7 +5,7 @@ Public Class frmdrive
         If sDrive.Length = 0 Then Exit Sub
         If My.Settings.UseVirusScanner And My.Settings.ScannerPath.Length > 0 Then
             ' The same command as a click on the scan balloon in frmmain.
-            Shell(My.Settings.ScannerPath & " " & sDrive, 1)
+            Shell(My.Settings.ScannerPath & " " & sDrive, AppWinStyle.NormalFocus)
             lblResult.Text = "Scan von " & sDrive & " gestartet."
         Else
             lblResult.Text = "Kein Virenscanner eingestellt (Einstellungen)."

@@ -131,9 +131,8 @@ Public Class frmmain
         If sOnScan Then
             If My.Settings.UseVirusScanner Then
                 If My.Settings.ScannerPath.Length > 0 Then
-                    ' The drive from ScanDrive is appended after one space; style 1 opens the
-                    ' scanner window normally with focus.
-                    Shell(My.Settings.ScannerPath & " " & sDrive, 1)
+                    ' The drive from ScanDrive is appended after one space.
+                    Shell(My.Settings.ScannerPath & " " & sDrive, AppWinStyle.NormalFocus)
                 End If
             End If
             sOnScan = False
